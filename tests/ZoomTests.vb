@@ -22,7 +22,7 @@ Public Class ZoomTests
         Dim f As frmZoom = ShowZoom(Home)
         Assert.Equal("Zoom v1.0.0 by Jane Example", f.Text)
         Dim defaults As String() = IO.File.ReadAllLines(Ini)
-        Assert.Equal({"[Zoom v1.0.0 by Jane Example]", "AlwaysOnTop=True", "Cross=1", "FormHeight=" & f.Height, "FormWidth=" & f.Width, "FormX=149", "FormY=149", "WindowState=Normal", "ZoomRatio=12"}, defaults)
+        Assert.Equal({"[Zoom v1.0.0 by Jane Example]", "AlwaysOnTop=True", "Cross=1", "FormHeight=404", "FormWidth=488", "FormX=149", "FormY=149", "WindowState=Normal", "ZoomRatio=12"}, defaults)
         f.Close()
         Dim written As New Date(2020, 1, 1)
         IO.File.SetLastWriteTime(Ini, written)
@@ -32,21 +32,18 @@ Public Class ZoomTests
         Assert.Equal(defaults, IO.File.ReadAllLines(Ini))
     End Sub
 
-    Private Function ColourUnderPointer(colour As Color) As Form
-        Dim patch As New Form With {.BackColor = colour, .FormBorderStyle = FormBorderStyle.None, .StartPosition = FormStartPosition.Manual, .Bounds = New Rectangle(700, 500, 200, 200), .ShowInTaskbar = False}
-        patch.Show()
-        Cursor.Position = New Point(800, 600)
-        Pump(300)
-        Return patch
-    End Function
-
     <Fact>
-    Public Sub MagnifyShowsAreaPointerAndColour()
+    Public Sub MagnifyShowsAreaPointerAndColourShortenedToFit()
         Dim f As frmZoom = ShowZoom(Home)
-        Using ColourUnderPointer(Color.FromArgb(12, 34, 56))
-            Dim text As String = Tick(f)
-            Assert.Equal("Viewing Area: 40×25 pixels" & vbCrLf & "Pointer Coordinates: (800;600)" & vbCrLf & "Colour (RGB): 12-34-56  #0C2238", text)
+        Using patch As New Form With {.BackColor = Color.FromArgb(12, 34, 56), .FormBorderStyle = FormBorderStyle.None, .StartPosition = FormStartPosition.Manual, .Bounds = New Rectangle(700, 500, 200, 200), .ShowInTaskbar = False}
+            patch.Show()
+            Cursor.Position = New Point(800, 600)
+            Pump(300)
+            Assert.Equal("Viewing Area: 40×25 pixels" & vbCrLf & "Pointer Coordinates: (800;600)" & vbCrLf & "Colour (RGB): 12-34-56  #0C2238", Tick(f))
             Assert.Equal(f.picZoom.ClientSize, f.picZoom.Image.Size)
+            f.Width = f.MinimumSize.Width
+            Pump(200)
+            Assert.Equal("14×25" & vbCrLf & "(800;600)" & vbCrLf & "#0C2238", Tick(f))
         End Using
     End Sub
 
