@@ -7,7 +7,7 @@ Public Class ZoomTests
     Private ReadOnly Ini As String = IO.Path.Combine(Home, "Zoom.ini")
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Global.Zoom.My.MyProject.Forms.frmZoom.Close()
+        Global.Zoom.My.MyProject.Forms.frmZoom = Nothing
         Pump(100)
     End Sub
 
