@@ -83,18 +83,17 @@ Public Class AboutTests
         Registry.SetValue(Command, "", Stub("browser.exe") & " ""%1""")
         Try
             WithAbout(Sub(a)
-                          Dim opened As Integer = 0
-                          For Each c In {(CObj(a.lblURLDrasaRex), "http://www.drasarex.net/Software.html#Zoom", "http://www.drasarex.net/Software.html#Zoom"),
-                                         (CObj(a.lbleMailDrasaRex), "mailto://DrasaRex@drasarex.net?subject=Zoom_v1.0.0", "DrasaRex@drasarex.net"),
-                                         (CObj(a.picLicence), "http://creativecommons.org/licenses/by-nc-nd/4.0/", "http://creativecommons.org/licenses/by-nc-nd/4.0/")}
-                              Run(a, If(c.Item1 Is a.picLicence, "picLicence_Click", "lbl_Click"), c.Item1, EventArgs.Empty)
-                              opened += 1
+                          Dim links = {("lbl_Click", CObj(a.lblURLDrasaRex), "http://www.drasarex.net/Software.html#Zoom", "http://www.drasarex.net/Software.html#Zoom"),
+                                       ("lbl_Click", CObj(a.lbleMailDrasaRex), "mailto://DrasaRex@drasarex.net?subject=Zoom_v1.0.0", "DrasaRex@drasarex.net"),
+                                       ("picLicence_Click", CObj(a.picLicence), "http://creativecommons.org/licenses/by-nc-nd/4.0/", "http://creativecommons.org/licenses/by-nc-nd/4.0/")}
+                          For i As Integer = 0 To links.Length - 1
+                              Run(a, links(i).Item1, links(i).Item2, EventArgs.Empty)
                               Dim until As Date = Now.AddSeconds(5)
-                              Do While IO.File.ReadAllLines(log).Length < opened And Now < until
+                              Do While IO.File.ReadAllLines(log).Length <= i And Now < until
                                   Pump(50)
                               Loop
-                              Assert.Equal(c.Item2, IO.File.ReadAllLines(log).Last())
-                              Assert.Equal(c.Item3, Clipboard.GetText())
+                              Assert.Equal(links(i).Item3, IO.File.ReadAllLines(log).Last())
+                              Assert.Equal(links(i).Item4, Clipboard.GetText())
                           Next
                       End Sub)
         Finally
