@@ -351,7 +351,12 @@ Public Class frmZoom
                                 lblZoom.Tag = t(3)
                             End If
                         End Using
+                        gr.Dispose()
+                        bmg.Dispose()
+                        ' The bitmap shown so far is released as soon as it is replaced.
+                        Dim shown As Image = picZoom.Image
                         picZoom.Image = bmp
+                        If shown IsNot Nothing And shown IsNot picZoom.ErrorImage Then shown.Dispose()
                     Else
                         picZoom.Image = picZoom.ErrorImage
                     End If

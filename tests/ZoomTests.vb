@@ -41,9 +41,12 @@ Public Class ZoomTests
             Pump(300)
             Assert.Equal("Viewing Area: 40×25 pixels" & vbCrLf & "Pointer Coordinates: (800;600)" & vbCrLf & "Colour (RGB): 12-34-56  #0C2238", Tick(f))
             Assert.Equal(f.picZoom.ClientSize, f.picZoom.Image.Size)
+            Dim replaced As Image = f.picZoom.Image
             f.Width = f.MinimumSize.Width
             Pump(200)
             Assert.Equal("14×25" & vbCrLf & "(800;600)" & vbCrLf & "#0C2238", Tick(f))
+            ' A redraw releases the bitmap it replaces.
+            Assert.Throws(Of ArgumentException)(Function() replaced.Width)
         End Using
     End Sub
 
