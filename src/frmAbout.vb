@@ -10,6 +10,7 @@ Public Class frmAbout
     Private Sub BrowserClipboard(ByVal Addr As String)
         ' Apre l'indirizzo di posta elettronica o la pagina internet "Addr" nel browser predefinito e lo copia nella clipboard
 
+        On Error Resume Next
         If InStr(Addr, "@") > 0 Then
             ' Opens a mailto whose subject is the product name and version, for example
             ' Zoom_v1.2.3.
@@ -17,6 +18,7 @@ Public Class frmAbout
         Else
             Shell(DefaultBrowser & " " & Addr, AppWinStyle.NormalFocus)
         End If
+        On Error GoTo 0
         ' The address is copied even when the browser fails to start.
         Clipboard.SetText(Addr)
 
@@ -92,6 +94,8 @@ Public Class frmAbout
     Private Sub frmAbout_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' Controllo automatico degli aggiornamenti
         Dim CheckThread As New System.Threading.Thread(AddressOf UpdatesCheck)
+        ' A background thread does not keep the program running after it is closed.
+        CheckThread.IsBackground = True
 
         ' The worker thread only writes CheckResult; this timer copies it into lblCheck every 42
         ' ms on the UI thread.

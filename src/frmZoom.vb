@@ -69,6 +69,8 @@ Public Class frmZoom
     Private Function IniData(ByVal line As String, ByVal head As String, ByVal def As Object, ByRef INIok As Boolean, Optional ByVal min As Integer = Integer.MinValue, Optional ByVal max As Integer = Integer.MinValue) As Object
         Dim R As Object
 
+        ' A file that ends early gives Nothing, which counts as a missing value.
+        If line Is Nothing Then line = ""
         If TypeOf def Is Integer Then
             ' An integer value must be non-empty and shorter than 10 characters.
             If line.StartsWith(head) And Len(line) > Len(head) And Len(line) < Len(head) + 10 Then
