@@ -44,13 +44,13 @@ Public Class frmAbout
                 DownloadedString = Mid(DownloadedString, index + Len(My.Application.Info.ProductName & " v"))
 
                 ' Ricerca la fine della linea
-                index = InStr(DownloadedString, Chr(13))
+                index = InStr(DownloadedString, vbCr)
                 If index > 0 Then
                     'Taglia il resto della linea
                     DownloadedString = Strings.Left(DownloadedString, index - 1)
                 End If
                 ' Cutting at CR and then at LF handles both CRLF and bare LF line ends.
-                index = InStr(DownloadedString, Chr(10))
+                index = InStr(DownloadedString, vbLf)
                 If index > 0 Then
                     'Taglia il resto della linea
                     DownloadedString = Strings.Left(DownloadedString, index - 1)

@@ -237,9 +237,9 @@ Public Class frmZoom
     Private Sub cboRatio_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cboRatio.KeyPress
         ' Only backspace, digits and one decimal mark are kept. A comma becomes a point because
         ' Val reads only a point.
-        If e.KeyChar <> Chr(8) And e.KeyChar <> "," And e.KeyChar <> "." And (e.KeyChar < Chr(48) Or e.KeyChar > Chr(57)) Then e.KeyChar = ""
-        If e.KeyChar = Chr(44) Then e.KeyChar = Chr(46)
-        If e.KeyChar = Chr(46) And InStr(cboRatio.Text, Chr(46)) > 0 Then e.KeyChar = ""
+        If e.KeyChar <> vbBack And e.KeyChar <> "," And e.KeyChar <> "." And (e.KeyChar < Chr(48) Or e.KeyChar > Chr(57)) Then e.KeyChar = ""
+        If e.KeyChar = "," Then e.KeyChar = "."
+        If e.KeyChar = "." And InStr(cboRatio.Text, ".") > 0 Then e.KeyChar = ""
         ' KeyPress runs before the key is inserted, so this checks the previous text.
         CheckZoom()
     End Sub
