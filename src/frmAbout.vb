@@ -172,7 +172,7 @@ Public Class frmAbout
     ''' </summary>
     Private Sub lbl_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbleMailDrasaRex.Click, lblURLDrasaRex.Click
         ' Comportamento del clic sull'eMail e sull'URL
-        If Strings.Mid(sender.ToString(), 35).ToString.StartsWith("http://") Then
+        If Strings.Mid(sender.ToString(), 35).StartsWith("http://") Then
             BrowserClipboard(Strings.Mid(sender.ToString(), 35) & "#" & My.Application.Info.ProductName)
         Else
             BrowserClipboard(Strings.Mid(sender.ToString(), 35))

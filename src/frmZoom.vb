@@ -267,7 +267,7 @@ Public Class frmZoom
         Me.TopMost = chkOnTop.Checked
     End Sub
 
-    Private Overloads Sub cmdAbout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAbout.Click
+    Private Sub cmdAbout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAbout.Click
         frmAbout.Tag = True
         ' Matches the owner, so the dialog is not hidden behind a topmost window.
         frmAbout.TopMost = Me.TopMost
